@@ -1,4 +1,4 @@
-<%@ Page EnableEventValidation="true" Language="VB" AutoEventWireup="false" CodeFile="TheatreParameter.aspx.vb"
+<%@ Page EnableEventValidation="true" Language="VB" AutoEventWireup="false" CodeBehind="TheatreParameter.aspx.vb"
     Inherits="Theatre_TheatreParameter" EnableViewState="true" MaintainScrollPositionOnPostback="false"
     %>
 
