@@ -132,6 +132,8 @@
                                             </th>
                                             <th style="text-align: center; width: 9%;">Lab Counter
                                             </th>
+                                            <th style="text-align: center; width: 3%;">Surgery
+                                            </th>
                                             <th style="text-align: center; width: 3%;">Idle Time
                                             </th>
                                             <th>

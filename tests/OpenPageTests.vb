@@ -78,10 +78,13 @@ Public Class OpenPageTests
     Public Sub DatabaseErrorIsLoggedAndThePageStillRenders()
         Dim log = Path.Combine(Database.Root, "src", "App_Data", "TheatreParameter.log")
         Dim before = If(File.Exists(log), New FileInfo(log).Length, 0)
-        Database.Query("ALTER TABLE fee_service RENAME TO fee_service_gone")
         _site.SignIn("H01", "T01")
-
-        _site.Send("TheatreParameter.aspx")
+        Database.Query("ALTER TABLE fee_service RENAME TO fee_service_gone")
+        Try
+            _site.Send("TheatreParameter.aspx")
+        Finally
+            Database.Query("ALTER TABLE fee_service_gone RENAME TO fee_service")
+        End Try
 
         Assert.Contains("Warning: Unable to retrieve saved info", _site.Messages())
         Assert.Equal("T02", _site.Value("DRPdfltOutlet"))
