@@ -14,6 +14,12 @@ if ! dpkg -s $packages >/dev/null 2>&1; then
 fi
 
 dotnet build src/App.vbproj -nologo -v q
+# jQuery and jQuery UI (with the cupertino theme the page links) from npm.
+npm ci --no-audit --no-fund --silent
+mkdir -p src/jqueryui/css/cupertino
+cp node_modules/jquery/dist/jquery.min.js node_modules/jquery-ui/dist/jquery-ui.min.js src/jqueryui/
+cp -r node_modules/jquery-ui/dist/themes/cupertino/images src/jqueryui/css/cupertino/
+cp node_modules/jquery-ui/dist/themes/cupertino/jquery-ui.css src/jqueryui/css/cupertino/jquery-ui-1.10.0.custom.css
 cp stubs/SignIn.aspx src/SignIn.aspx
 
 # PostgreSQL: Debian's cluster, with the role and database of src/web.config.

@@ -13,6 +13,9 @@
     <link href="../CSS/EMRPatientRecord.css" rel="stylesheet" type="text/css" />
     <link href="../css/NSStyle.css" rel="stylesheet" type="text/css" />
     <link href="../jqueryui/css/cupertino/jquery-ui-1.10.0.custom.css" rel="stylesheet" />
+    <script src="../jqueryui/jquery.min.js" type="text/javascript"></script>
+    <script src="../jqueryui/jquery-ui.min.js" type="text/javascript"></script>
+    <script src="../Scripts/TheatreParameter.js" type="text/javascript"></script>
    
 </head>
 <body>

@@ -72,6 +72,16 @@ Namespace Cylaza.Mediware.CAS.Core
                          "LEFT JOIN fee_service c ON c.sv_code = h.mhc_anaesthcharge WHERE h.mh_code = @p0", hospital)
         End Function
 
+        ''' <summary>Medical stores whose name holds the text, for the picker.</summary>
+        Public Function GetMedicalStores(name As String) As DataTable
+            Return Query("SELECT st_code AS code, psc_desc AS label FROM medical_store WHERE psc_desc ILIKE '%' || @p0 || '%' ORDER BY psc_desc", name)
+        End Function
+
+        ''' <summary>Fee services whose name holds the text, for the pickers.</summary>
+        Public Function GetFeeServices(name As String) As DataTable
+            Return Query("SELECT sv_code AS code, svc_desc AS label FROM fee_service WHERE svc_desc ILIKE '%' || @p0 || '%' ORDER BY svc_desc", name)
+        End Function
+
         ''' <summary>
         ''' Stores the settings, the medical stores and the outlet rows of a hospital in one
         ''' transaction. False, with nothing stored, when the hospital has no row.
