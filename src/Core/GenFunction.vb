@@ -35,9 +35,9 @@ Namespace Cylaza.Mediware.CAS.Core
         ''' Appends the message and the exception to the log file named by the LogFile setting.
         ''' </summary>
         Public Sub AddToLogFile(message As String, ex As Exception, userId As String, screen As String)
-            Dim path As String = HttpContext.Current.Server.MapPath(ConfigurationManager.AppSettings("LogFile"))
-            Directory.CreateDirectory(System.IO.Path.GetDirectoryName(path))
-            File.AppendAllText(path, String.Format("{0:yyyy-MM-dd HH:mm:ss} {1} {2} {3}{4}{5}{4}", DateTime.Now, userId, screen, message, Environment.NewLine, ex))
+            Dim logFile As String = HttpContext.Current.Server.MapPath(ConfigurationManager.AppSettings("LogFile"))
+            Directory.CreateDirectory(Path.GetDirectoryName(logFile))
+            File.AppendAllText(logFile, String.Format("{0:yyyy-MM-dd HH:mm:ss} {1} {2} {3}{4}{5}{4}", DateTime.Now, userId, screen, message, Environment.NewLine, ex))
         End Sub
 
     End Class
