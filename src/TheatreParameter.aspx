@@ -482,7 +482,7 @@
                             <div style="margin-top: 10px;">
                                 <center>
                             <input type="hidden" id="HidBilCounter" runat="server" />
-                            <asp:Button ID="btSave" runat="server" Text="Save[Alt + S]" CssClass="NewButton"
+                            <asp:Button ID="btSave" runat="server" Text="Save[Alt + S]" CssClass="NewButton" AccessKey="S"
                                         UseSubmitBehavior="false" ToolTip="Click to save" Style="padding: 5px; width: 100px; margin-left: 74%;" />
                                 </center>
                             </div>
