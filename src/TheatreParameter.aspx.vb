@@ -977,11 +977,15 @@ Partial Class Theatre_TheatreParameter
                     Exit Sub
                 End If
             ElseIf Len(Trim(hidEditOutlet.Value)) > 0 Then
-                ' Edit mode. The row for the selected outlet is taken from the rebuilt table
-                ' itself, so the assignments below change it in place. This relies on DRPoutlet
-                ' still holding the outlet that the edit command loaded. FirstOrDefault gives
-                ' Nothing when no row has that code.
-                _dRowOutletParam = _dtblOutletParam.Select("OU_CODE='" & Trim(DRPoutlet.SelectedValue) & "'").FirstOrDefault()
+                ' Edit mode. The row of the outlet that the edit command loaded is taken from the
+                ' rebuilt table itself, so the assignments below change it in place, also when
+                ' another outlet is now selected. That outlet must have no row of its own.
+                If Trim(DRPoutlet.SelectedValue) <> Trim(hidEditOutlet.Value) AndAlso _dtblOutletParam.Select("OU_CODE='" & Trim(DRPoutlet.SelectedValue) & "'").Count() > 0 Then
+                    _genFn.RunScript(Me, "ShowError('Warning','Settings for selected outlet already added');", True)
+                    DRPoutlet.Focus()
+                    Exit Sub
+                End If
+                _dRowOutletParam = _dtblOutletParam.Select("OU_CODE='" & Trim(hidEditOutlet.Value) & "'").FirstOrDefault()
             End If
 
 
@@ -1100,8 +1104,9 @@ Partial Class Theatre_TheatreParameter
 
                         For i As Integer = 0 To .Items.Count - 1
 
-                            ' Rows are matched on the NS key carried as the command argument.
-                            If e.CommandArgument = CType(.Items(i).FindControl("hidNSkey"), HtmlControls.HtmlInputHidden).Value Then
+                            ' The row is the one whose edit button was pressed. Its NS key, the
+                            ' command argument, is empty for every row added since the last save.
+                            If e.Item.ItemIndex = i Then
 
                                 hidEditNSKey.Value = e.CommandArgument
 

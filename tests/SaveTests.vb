@@ -118,6 +118,44 @@ Public Class SaveTests
     End Sub
 
     <Fact>
+    Public Sub EditingTheSecondUnsavedRowLoadsAndReplacesThatRow()
+        Database.Query("INSERT INTO outlet VALUES ('T04', 'Neuro Theatre', 'T', 'H01')")
+        _site.Send("TheatreParameter.aspx")
+        _site.PostBack("btnUpdateInfo", New Dictionary(Of String, String) From {{"DRPoutlet", "T03"}, {"txtIdleTime", "20"}})
+        _site.PostBack("btnUpdateInfo", New Dictionary(Of String, String) From {{"DRPoutlet", "T04"}, {"txtIdleTime", "30"}})
+
+        _site.PostBack("", New Dictionary(Of String, String) From {{"rptOutletInfo$ctl04$imgEdit.x", "4"}, {"rptOutletInfo$ctl04$imgEdit.y", "4"}})
+
+        Assert.Equal("T04", _site.Value("DRPoutlet"))
+        Assert.Equal("30", _site.Value("txtIdleTime"))
+
+        _site.PostBack("btnUpdateInfo", New Dictionary(Of String, String) From {{"txtIdleTime", "35"}})
+
+        Assert.Equal({"T01", "T02", "T03", "T04"}, _site.RowValues("rptOutletInfo", "hidOutlet"))
+        Assert.Equal({"15", "10", "20", "35"}, _site.RowValues("rptOutletInfo", "hidIdleTime"))
+    End Sub
+
+    <Fact>
+    Public Sub EditedRowTakesAnotherOutletOnlyWhenNoRowHasIt()
+        _site.PostBack("", New Dictionary(Of String, String) From {{"rptOutletInfo$ctl02$imgEdit.x", "4"}, {"rptOutletInfo$ctl02$imgEdit.y", "4"}})
+
+        _site.PostBack("btnUpdateInfo", New Dictionary(Of String, String) From {{"DRPoutlet", "T01"}})
+
+        Assert.Contains("Warning: Settings for selected outlet already added", _site.Messages())
+        Assert.Equal({"T01", "T02"}, _site.RowValues("rptOutletInfo", "hidOutlet"))
+        Assert.Equal({"1", "2"}, _site.RowValues("rptOutletInfo", "hidNSkey"))
+
+        _site.PostBack("btnUpdateInfo", New Dictionary(Of String, String) From {{"DRPoutlet", "T03"}})
+
+        Assert.Equal({"T01", "T03"}, _site.RowValues("rptOutletInfo", "hidOutlet"))
+        Assert.Equal({"1", "2"}, _site.RowValues("rptOutletInfo", "hidNSkey"))
+
+        _site.PostBack("btSave")
+
+        Assert.Equal("1|T01" & vbLf & "2|T03", Database.Query("SELECT ns_key, ou_code FROM ns_param ORDER BY ns_key"))
+    End Sub
+
+    <Fact>
     Public Sub AddedStoreIsListedCheckedAndUncheckedStoreLeavesOnSave()
         _site.PostBack("btnMSadd", New Dictionary(Of String, String) From {
             {"txtMSname", "Cardiac Store"}, {"txtMSnameHideList", "MS03"}, {"txtMSnameActiveList", "Cardiac Store"}})
