@@ -140,6 +140,11 @@ Partial Class Theatre_TheatreParameter
 
                 End If
 
+            Else
+                DRPoutlet.Items.Clear()
+                DRPoutlet.Items.Insert(0, New ListItem("--Select--", ""))
+                DRPdfltOutlet.Items.Clear()
+                DRPdfltOutlet.Items.Insert(0, New ListItem("--Select--", ""))
             End If
             _DtblOutlets = New DataTable
             _DtblOutlets = _TheatreBll.Getoutlets("L", DRPhospital.SelectedValue)
@@ -463,92 +468,92 @@ Partial Class Theatre_TheatreParameter
 
                 ' Only an exact "Y" or "N" changes the selection. Any other stored value leaves
                 ' the dropdown as it was.
-                If dtblApprovals.Rows(0)("MHC_ANAESTHAPROVALREQD") = "N" Then
+                If dtblApprovals.Rows(0)("MHC_ANAESTHAPROVALREQD").ToString = "N" Then
                     ddlAnthApr.SelectedValue = "N"
-                ElseIf dtblApprovals.Rows(0)("MHC_ANAESTHAPROVALREQD") = "Y" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_ANAESTHAPROVALREQD").ToString = "Y" Then
                     ddlAnthApr.SelectedValue = "Y"
                 End If
 
-                If dtblApprovals.Rows(0)("MHC_SURGEONAPROVALREQD") = "N" Then
+                If dtblApprovals.Rows(0)("MHC_SURGEONAPROVALREQD").ToString = "N" Then
                     ddlSurgonApr.SelectedValue = "N"
-                ElseIf dtblApprovals.Rows(0)("MHC_SURGEONAPROVALREQD") = "Y" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_SURGEONAPROVALREQD").ToString = "Y" Then
                     ddlSurgonApr.SelectedValue = "Y"
                 End If
 
 
-                If dtblApprovals.Rows(0)("MHC_EQUIPMENTAPROVALREQD") = "N" Then
+                If dtblApprovals.Rows(0)("MHC_EQUIPMENTAPROVALREQD").ToString = "N" Then
                     ddlEquiptApr.SelectedValue = "N"
-                ElseIf dtblApprovals.Rows(0)("MHC_EQUIPMENTAPROVALREQD") = "Y" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_EQUIPMENTAPROVALREQD").ToString = "Y" Then
                     ddlEquiptApr.SelectedValue = "Y"
                 End If
-                If dtblApprovals.Rows(0)("MHC_CHKANAESTHAVAILABILIITY") = "N" Then
+                If dtblApprovals.Rows(0)("MHC_CHKANAESTHAVAILABILIITY").ToString = "N" Then
                     ddlAnthAvlAlert.SelectedValue = "N"
-                ElseIf dtblApprovals.Rows(0)("MHC_CHKANAESTHAVAILABILIITY") = "Y" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_CHKANAESTHAVAILABILIITY").ToString = "Y" Then
                     ddlAnthAvlAlert.SelectedValue = "Y"
                 End If
 
-                If dtblApprovals.Rows(0)("MHC_CHKCIRNURSEAVAILABILIITY") = "N" Then
+                If dtblApprovals.Rows(0)("MHC_CHKCIRNURSEAVAILABILIITY").ToString = "N" Then
                     ddlCircularAvlAlert.SelectedValue = "N"
-                ElseIf dtblApprovals.Rows(0)("MHC_CHKCIRNURSEAVAILABILIITY") = "Y" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_CHKCIRNURSEAVAILABILIITY").ToString = "Y" Then
                     ddlCircularAvlAlert.SelectedValue = "Y"
                 End If
 
 
-                If dtblApprovals.Rows(0)("MHC_CHKEQUIPAVAILABILIITY") = "N" Then
+                If dtblApprovals.Rows(0)("MHC_CHKEQUIPAVAILABILIITY").ToString = "N" Then
                     ddlEquiptAvlAlert.SelectedValue = "N"
-                ElseIf dtblApprovals.Rows(0)("MHC_CHKEQUIPAVAILABILIITY") = "Y" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_CHKEQUIPAVAILABILIITY").ToString = "Y" Then
                     ddlEquiptAvlAlert.SelectedValue = "Y"
                 End If
 
-                If dtblApprovals.Rows(0)("MHC_CHKSCRUPNURSEAVAILABILIITY") = "N" Then
+                If dtblApprovals.Rows(0)("MHC_CHKSCRUPNURSEAVAILABILIITY").ToString = "N" Then
                     ddlNursAvlAlert.SelectedValue = "N"
-                ElseIf dtblApprovals.Rows(0)("MHC_CHKSCRUPNURSEAVAILABILIITY") = "Y" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_CHKSCRUPNURSEAVAILABILIITY").ToString = "Y" Then
                     ddlNursAvlAlert.SelectedValue = "Y"
                 End If
 
 
-                If dtblApprovals.Rows(0)("MHC_CHKSURGEONAVAILABILIITY") = "N" Then
+                If dtblApprovals.Rows(0)("MHC_CHKSURGEONAVAILABILIITY").ToString = "N" Then
                     ddlSurgAvlAlert.SelectedValue = "N"
-                ElseIf dtblApprovals.Rows(0)("MHC_CHKSURGEONAVAILABILIITY") = "Y" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_CHKSURGEONAVAILABILIITY").ToString = "Y" Then
                     ddlSurgAvlAlert.SelectedValue = "Y"
                 End If
 
-                If dtblApprovals.Rows(0)("MHC_ERSMSTOANESTH") = "N" Then
+                If dtblApprovals.Rows(0)("MHC_ERSMSTOANESTH").ToString = "N" Then
                     ddlEMGSMSAnt.SelectedValue = "N"
-                ElseIf dtblApprovals.Rows(0)("MHC_ERSMSTOANESTH") = "Y" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_ERSMSTOANESTH").ToString = "Y" Then
                     ddlEMGSMSAnt.SelectedValue = "Y"
                 End If
 
-                If dtblApprovals.Rows(0)("MHC_ERSMSTONURSE") = "N" Then
+                If dtblApprovals.Rows(0)("MHC_ERSMSTONURSE").ToString = "N" Then
                     ddlEMGSMSNurs.SelectedValue = "N"
-                ElseIf dtblApprovals.Rows(0)("MHC_ERSMSTONURSE") = "Y" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_ERSMSTONURSE").ToString = "Y" Then
                     ddlEMGSMSNurs.SelectedValue = "Y"
                 End If
 
 
-                If dtblApprovals.Rows(0)("MHC_ERSMSTOSURGEON") = "N" Then
+                If dtblApprovals.Rows(0)("MHC_ERSMSTOSURGEON").ToString = "N" Then
                     ddlEMGSMSSur.SelectedValue = "N"
-                ElseIf dtblApprovals.Rows(0)("MHC_ERSMSTOSURGEON") = "Y" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_ERSMSTOSURGEON").ToString = "Y" Then
                     ddlEMGSMSSur.SelectedValue = "Y"
                 End If
 
 
-                If dtblApprovals.Rows(0)("MHC_CIRCULNSAPROVALREQD") = "N" Then
+                If dtblApprovals.Rows(0)("MHC_CIRCULNSAPROVALREQD").ToString = "N" Then
                     ddlCirNusApr.SelectedValue = "N"
-                ElseIf dtblApprovals.Rows(0)("MHC_CIRCULNSAPROVALREQD") = "Y" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_CIRCULNSAPROVALREQD").ToString = "Y" Then
                     ddlCirNusApr.SelectedValue = "Y"
                 End If
 
-                If dtblApprovals.Rows(0)("MHC_SCRUPNSAPROVALREQD") = "N" Then
+                If dtblApprovals.Rows(0)("MHC_SCRUPNSAPROVALREQD").ToString = "N" Then
                     ddlSubNusApr.SelectedValue = "N"
-                ElseIf dtblApprovals.Rows(0)("MHC_SCRUPNSAPROVALREQD") = "Y" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_SCRUPNSAPROVALREQD").ToString = "Y" Then
                     ddlSubNusApr.SelectedValue = "Y"
                 End If
 
 
-                If dtblApprovals.Rows(0)("MHC_STERNALENABLE") = "N" Then
+                If dtblApprovals.Rows(0)("MHC_STERNALENABLE").ToString = "N" Then
                     ddlStenClosur.SelectedValue = "N"
-                ElseIf dtblApprovals.Rows(0)("MHC_STERNALENABLE") = "Y" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_STERNALENABLE").ToString = "Y" Then
                     ddlStenClosur.SelectedValue = "Y"
                 End If
                 If Not IsDBNull(dtblApprovals.Rows(0)("MHN_PENDRESOURAPRVLHRS")) Then
@@ -607,23 +612,23 @@ Partial Class Theatre_TheatreParameter
 
                 End If
 
-                If dtblApprovals.Rows(0)("MHC_ALLOWSUMMARYSURGFEE") = "N" Then
+                If dtblApprovals.Rows(0)("MHC_ALLOWSUMMARYSURGFEE").ToString = "N" Then
                     ddlSurgeryFee.SelectedValue = "N"
-                ElseIf dtblApprovals.Rows(0)("MHC_ALLOWSUMMARYSURGFEE") = "Y" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_ALLOWSUMMARYSURGFEE").ToString = "Y" Then
                     ddlSurgeryFee.SelectedValue = "Y"
-                ElseIf dtblApprovals.Rows(0)("MHC_ALLOWSUMMARYSURGFEE") = "C" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_ALLOWSUMMARYSURGFEE").ToString = "C" Then
                     ddlSurgeryFee.SelectedValue = "C"
                 End If
 
-                If dtblApprovals.Rows(0)("MHC_THSREQADMNTYPE") = "N" Then
+                If dtblApprovals.Rows(0)("MHC_THSREQADMNTYPE").ToString = "N" Then
                     ddlShowBookingType.SelectedValue = "N"
-                ElseIf dtblApprovals.Rows(0)("MHC_THSREQADMNTYPE") = "Y" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_THSREQADMNTYPE").ToString = "Y" Then
                     ddlShowBookingType.SelectedValue = "Y"
                 End If
 
-                If dtblApprovals.Rows(0)("MHC_THSREQOTHERDETAILS") = "N" Then
+                If dtblApprovals.Rows(0)("MHC_THSREQOTHERDETAILS").ToString = "N" Then
                     ddlShowOtherdetl.SelectedValue = "N"
-                ElseIf dtblApprovals.Rows(0)("MHC_THSREQOTHERDETAILS") = "Y" Then
+                ElseIf dtblApprovals.Rows(0)("MHC_THSREQOTHERDETAILS").ToString = "Y" Then
                     ddlShowOtherdetl.SelectedValue = "Y"
                 End If
 
@@ -1176,8 +1181,8 @@ Partial Class Theatre_TheatreParameter
     ''' Reloads all lookups and settings for the newly chosen hospital.
     ''' </summary>
     Protected Sub DRPhospital_SelectedIndexChanged(sender As Object, e As System.EventArgs) Handles DRPhospital.SelectedIndexChanged
-        ' These are cleared before reloading because FillCombo leaves them untouched when the new
-        ' hospital has no theatre outlets.
+        ' These are cleared before reloading because FillCombo leaves the back days untouched when
+        ' the new hospital has no theatre outlets.
         DRPdfltOutlet.SelectedIndex = 0
         txtBlockBackDays.Value = ""
         txtQueryBackDays.Value = ""

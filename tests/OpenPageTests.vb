@@ -75,6 +75,32 @@ Public Class OpenPageTests
     End Sub
 
     <Fact>
+    Public Sub HospitalWithoutTheatreOutletsEmptiesBothOutletLists()
+        Database.Query("DELETE FROM outlet WHERE ou_code = 'T11'")
+        _site.SignIn("H01", "T01")
+        _site.Send("TheatreParameter.aspx")
+
+        _site.PostBack("DRPhospital", New Dictionary(Of String, String) From {{"DRPhospital", "H02"}})
+
+        Assert.Equal({"--Select--"}, _site.Options("DRPoutlet"))
+        Assert.Equal({"--Select--"}, _site.Options("DRPdfltOutlet"))
+    End Sub
+
+    <Fact>
+    Public Sub NullApprovalFlagLeavesTheLaterSettingsLoaded()
+        Database.Query("ALTER TABLE hospital ALTER COLUMN mhc_anaesthaprovalreqd DROP NOT NULL; " &
+                       "UPDATE hospital SET mhc_anaesthaprovalreqd = NULL WHERE mh_code = 'H01'")
+        _site.SignIn("H01", "T01")
+        _site.Send("TheatreParameter.aspx")
+
+        Assert.Empty(_site.Messages())
+        Assert.Equal("N", _site.Value("ddlAnthApr"))
+        Assert.Equal("Y", _site.Value("ddlSurgonApr"))
+        Assert.Equal("24", _site.Value("ddlAprTiming"))
+        Assert.Equal("Surgeon Consultation Fee", _site.Value("txtSurgeonFee"))
+    End Sub
+
+    <Fact>
     Public Sub DatabaseErrorIsLoggedAndThePageStillRenders()
         Dim log = Path.Combine(Database.Root, "src", "App_Data", "TheatreParameter.log")
         Dim before = If(File.Exists(log), New FileInfo(log).Length, 0)
