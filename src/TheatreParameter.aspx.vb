@@ -411,10 +411,10 @@ Partial Class Theatre_TheatreParameter
 
 
             dtblParameters = _TheatreBll.RetrieveParameters(Session.Item("OutletCode"))
-            ' A session MH_CODE takes precedence over the hospital dropdown, which is used only
-            ' when the session has none. The outlet parameters above are keyed by the session
-            ' outlet code alone, not by the selected hospital.
-            dtblApprovals = _TheatreBll.RetrieveApprovalBookingAlertParameters(CStr(If(Session.Item("MH_CODE") Is Nothing, DRPhospital.SelectedValue, Session.Item("MH_CODE"))))
+            ' The settings are those of the selected hospital, which btSave saves them under. The
+            ' outlet parameters above are keyed by the session outlet code alone, not by the
+            ' selected hospital.
+            dtblApprovals = _TheatreBll.RetrieveApprovalBookingAlertParameters(DRPhospital.SelectedValue)
 
             If dtblParameters.Rows.Count > 0 Then
 
