@@ -450,14 +450,14 @@ Partial Class Theatre_TheatreParameter
                     DRPsurgery.SelectedIndex = 0
                 End If
 
-                DRPoutletChange.Items.Insert(0, New ListItem("--Select--", ""))
+                If DRPoutletChange.Items.FindByValue("") Is Nothing Then DRPoutletChange.Items.Insert(0, New ListItem("--Select--", ""))
                 DRPoutletChange.SelectedIndex = 0
 
             Else
 
                 hidIEmode.Value = "I"
-                DRPoutletChange.Items.Insert(0, New ListItem("--Select--", ""))
-                DRPlab.Items.Insert(0, New ListItem("--Select--", ""))
+                If DRPoutletChange.Items.FindByValue("") Is Nothing Then DRPoutletChange.Items.Insert(0, New ListItem("--Select--", ""))
+                If DRPlab.Items.FindByValue("") Is Nothing Then DRPlab.Items.Insert(0, New ListItem("--Select--", ""))
                 DRPlab.SelectedIndex = 0
                 DRPoutletChange.SelectedIndex = 0
                 DRPsurgery.SelectedIndex = 0
