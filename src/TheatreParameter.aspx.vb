@@ -79,7 +79,6 @@ Partial Class Theatre_TheatreParameter
         Try
 
             Dim _dtblDefaultOutlet As DataTable
-            Dim _hk_locationmasterdto As New HK_LocationMasterDto
             Dim _TheatreBll As New TheaterBLL
             Dim _DtblOutlets As New DataTable
 

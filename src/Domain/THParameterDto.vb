@@ -71,7 +71,4 @@ Namespace Cylaza.Mediware.CAS.Domain
         Public Property AnesthesiaFee As String
     End Class
 
-    Public Class HK_LocationMasterDto
-    End Class
-
 End Namespace
