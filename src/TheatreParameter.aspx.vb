@@ -42,7 +42,7 @@ Partial Class Theatre_TheatreParameter
         Try
 
             Dim _drpTHbll As New TheaterBLL
-            Dim _dtHoCode As New DataTable
+            Dim _dtHoCode As DataTable
 
             _dtHoCode = _drpTHbll.GetHospitals()
             If _dtHoCode.Rows.Count > 0 Then
@@ -80,9 +80,7 @@ Partial Class Theatre_TheatreParameter
 
             Dim _dtblDefaultOutlet As DataTable
             Dim _TheatreBll As New TheaterBLL
-            Dim _DtblOutlets As New DataTable
-
-            _dtblDefaultOutlet = New DataTable
+            Dim _DtblOutlets As DataTable
 
             ' The "T" outlet list feeds both the outlet and the default outlet dropdowns.
             _DtblOutlets = _TheatreBll.Getoutlets("T", DRPhospital.SelectedValue)
@@ -145,7 +143,6 @@ Partial Class Theatre_TheatreParameter
                 DRPdfltOutlet.Items.Clear()
                 DRPdfltOutlet.Items.Insert(0, New ListItem("--Select--", ""))
             End If
-            _DtblOutlets = New DataTable
             _DtblOutlets = _TheatreBll.Getoutlets("L", DRPhospital.SelectedValue)
 
             If _DtblOutlets.Rows.Count > 0 Then
@@ -162,7 +159,6 @@ Partial Class Theatre_TheatreParameter
             End If
 
             'Load Medical stores 
-            _DtblOutlets = New DataTable
             _DtblOutlets = _TheatreBll.GetExistingMedicalStores()
 
             If _DtblOutlets.Rows.Count > 0 Then
@@ -175,7 +171,6 @@ Partial Class Theatre_TheatreParameter
 
             'Nurse Params table load
 
-            _DtblOutlets = New DataTable
             ' These rows are the working outlet list. Updates and edits change only the repeater
             ' until btSave sends it.
             _DtblOutlets = _TheatreBll.GetOutletWiseDetails(DRPhospital.SelectedValue)
@@ -189,8 +184,6 @@ Partial Class Theatre_TheatreParameter
 
 
             'Pharmacy Counter
-            _DtblOutlets = New DataTable
-
 
             _DtblOutlets = _TheatreBll.GetPharmacies(DRPhospital.SelectedValue)
 
@@ -206,7 +199,7 @@ Partial Class Theatre_TheatreParameter
                 DRPPharmacy.Items.Insert(0, New ListItem("--Select--", ""))
             End If
 
-            Dim dtbPharmacyCounter As New DataTable
+            Dim dtbPharmacyCounter As DataTable
 
             dtbPharmacyCounter = _TheatreBll.GetPHCounters(DRPhospital.SelectedValue)
 
@@ -223,8 +216,6 @@ Partial Class Theatre_TheatreParameter
             End If
 
             'Lab Counter
-
-            _DtblOutlets = New DataTable
 
 
             _DtblOutlets = _TheatreBll.GetBLCounters(DRPhospital.SelectedValue)
@@ -405,9 +396,6 @@ Partial Class Theatre_TheatreParameter
 
             Dim dtblParameters, dtblApprovals As DataTable
             Dim _TheatreBll As New TheaterBLL
-            dtblParameters = New DataTable
-            dtblApprovals = New DataTable
-
 
             dtblParameters = _TheatreBll.RetrieveParameters(Session.Item("OutletCode"))
             ' The settings are those of the selected hospital, which btSave saves them under. The
