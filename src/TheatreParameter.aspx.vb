@@ -277,13 +277,9 @@ Partial Class Theatre_TheatreParameter
 
             Dim _dtblMedStores As New DataTable
             Dim _dRowMedStores As DataRow
-            Dim slno, serialno As Integer
-
-            Dim _updateValue As Boolean
+            Dim serialno As Integer
 
             serialno = 0
-            slno = 0
-            _updateValue = False
             ' Both this table and the list from GetExistingMedicalStores are bound to rptStores.
             ' These column names must therefore be the ones its template reads.
             _dtblMedStores.Columns.Add("SLno")
@@ -323,9 +319,6 @@ Partial Class Theatre_TheatreParameter
                         End If
 
 
-                        slno = _dRowMedStores("SLno")
-
-
                         _dtblMedStores.Rows.Add(_dRowMedStores)
 
                     Next
@@ -353,9 +346,6 @@ Partial Class Theatre_TheatreParameter
                 _dRowMedStores("PSC_DESC") = txtMSnameActiveList.Value
                 ' A newly added store starts checked, so it is saved unless the user unchecks it.
                 _dRowMedStores("Checked") = True
-
-                slno = _dRowMedStores("SLno")
-
 
                 If _dtblMedStores.Select("ST_CODE='" & txtMSnameHideList.Value & "'").Count() = 0 Then
                     _dtblMedStores.Rows.Add(_dRowMedStores)
@@ -897,13 +887,6 @@ Partial Class Theatre_TheatreParameter
 
             Dim _dtblOutletParam As New DataTable
             Dim _dRowOutletParam As DataRow = Nothing
-            Dim slno, serialno As Integer
-
-            Dim _updateValue As Boolean
-
-            serialno = 0
-            slno = 0
-            _updateValue = False
 
             ' Likewise, these names must match what GetOutletWiseDetails returns, because both
             ' sources feed rptOutletInfo.
