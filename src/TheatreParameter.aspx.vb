@@ -41,10 +41,10 @@ Partial Class Theatre_TheatreParameter
 
         Try
 
-            Dim _drpTHbll As New TheaterBLL
+            Dim _theatreBll As New TheaterBLL
             Dim _dtHoCode As DataTable
 
-            _dtHoCode = _drpTHbll.GetHospitals()
+            _dtHoCode = _theatreBll.GetHospitals()
             If _dtHoCode.Rows.Count > 0 Then
                 DRPhospital.Items.Clear()
                 DRPhospital.DataSource = _dtHoCode
